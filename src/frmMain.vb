@@ -207,6 +207,42 @@ Public Class frmMain
         End If
     End Sub
 
+    Private Sub FillTree()
+        ' List every VM of the inventory, from the root folder down
+        treVMs.Nodes.Clear()
+        AddEntity(aClient.GetServiceContent.rootFolder)
+    End Sub
+
+    Private Sub AddEntity(ByVal mor As ManagedObjectReference)
+        Dim aChild As ManagedObjectReference
+        Dim aVMNode As TreeNode
+        Dim aVMObj As VMListObj
+        Dim vHW As VirtualHardware
+        Dim vDevice As VirtualDevice
+
+        Select Case mor.type
+            Case "Folder"
+                For Each aChild In CType(aClient.GetDynamicProperty(mor, "childEntity")(0).propSet(0).val, ManagedObjectReference())
+                    AddEntity(aChild)
+                Next
+            Case "Datacenter"
+                AddEntity(CType(aClient.GetDynamicProperty(mor, "vmFolder")(0).propSet(0).val, ManagedObjectReference))
+            Case "VirtualMachine"
+                aVMObj = New VMListObj
+                aVMObj.Ref = mor
+                aVMObj.ResPool = CType(aClient.GetDynamicProperty(mor, "resourcePool")(0).propSet(0).val, ManagedObjectReference)
+                aVMNode = treVMs.Nodes.Add(CStr(aClient.GetDynamicProperty(mor, "name")(0).propSet(0).val))
+                aVMNode.Tag = aVMObj
+                ' One child per network card, its Tag the card itself
+                vHW = CType(aClient.GetDynamicProperty(mor, "config.hardware")(0).propSet(0).val, VirtualHardware)
+                For Each vDevice In vHW.device
+                    If TypeOf vDevice Is VirtualEthernetCard Then
+                        aVMNode.Nodes.Add(CType(vDevice.backing, VirtualEthernetCardNetworkBackingInfo).deviceName).Tag = vDevice
+                    End If
+                Next
+        End Select
+    End Sub
+
     Private Sub cmdReload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdReload.Click
         FillTree()
     End Sub
