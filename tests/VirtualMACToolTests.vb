@@ -3,7 +3,7 @@
 Public Class VirtualMACToolTests
     Implements IDisposable
     Private WithEvents aTimer As New Timer With {.Interval = 100}
-    ' Passwords for the login dialog, one a try; Nothing clicks Cancel
+    ' Passwords for the login dialog, one a try; when none are left, Cancel
     Private Passwords As New Queue(Of String)
     ' Answers to the certificate prompt, one a try
     Private Trusts As New Queue(Of Boolean)
@@ -15,12 +15,14 @@ Public Class VirtualMACToolTests
         Dim aForm As Form = Application.OpenForms.Cast(Of Form)().Last()
         Dim aLogin As Form1 = TryCast(aForm, Form1)
 
-        If aLogin IsNot Nothing AndAlso Passwords.Count > 0 Then
+        If aLogin IsNot Nothing AndAlso Passwords.Count = 0 Then
+            aLogin.cmdCancel.PerformClick()
+        ElseIf aLogin IsNot Nothing Then
             aLogin.txtServer.Text = "localhost"
             aLogin.txtUserName.Text = "administrator"
-            aLogin.txtPassword.Text = Passwords.Peek()
+            aLogin.txtPassword.Text = Passwords.Dequeue()
             ' Clicked after this tick, so that the timer answers the dialogs the click opens
-            If Passwords.Dequeue() Is Nothing Then aLogin.cmdCancel.PerformClick() Else aLogin.BeginInvoke(New MethodInvoker(AddressOf aLogin.cmdOK.PerformClick))
+            aLogin.BeginInvoke(New MethodInvoker(AddressOf aLogin.cmdOK.PerformClick))
         ElseIf aForm.GetType().Name = "MessageBoxForm" Then
             Messages.Add(CStr(aForm.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(aForm)))
             If Messages.Last().StartsWith("The server's certificate") AndAlso Trusts.Dequeue() Then
@@ -91,7 +93,6 @@ Public Class VirtualMACToolTests
     Public Sub CancelClosesWithoutFillingTheTree()
         Dim frm As New frmMain
 
-        Passwords.Enqueue(Nothing)
         aTimer.Start()
         frm.Show()
         Assert.True(frm.IsDisposed)
