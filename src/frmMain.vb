@@ -284,17 +284,17 @@ Public Class frmMain
             tmpString = CStr(aClient.GetDynamicProperty(CType(aVMNode.Tag, VMListObj).ResPool, "summary.name")(0).propSet(0).val)
 
             ' Add VM information(based on free flowing text)
-            myReport.Append("<VirtualMachine><Name>").Append(aVMNode.Text).AppendLine("</Name>")
-            myReport.Append("<Hostname>").Append(tmpGuest.hostName).AppendLine("</Hostname>")
-            myReport.Append("<OS>").Append(tmpGuest.guestFullName).AppendLine("</OS>")
-            myReport.Append("<ResourcePool>").Append(tmpString).AppendLine("</ResourcePool>")
+            myReport.Append("<VirtualMachine><Name>").Append(Security.SecurityElement.Escape(aVMNode.Text)).AppendLine("</Name>")
+            myReport.Append("<Hostname>").Append(Security.SecurityElement.Escape(tmpGuest.hostName)).AppendLine("</Hostname>")
+            myReport.Append("<OS>").Append(Security.SecurityElement.Escape(tmpGuest.guestFullName)).AppendLine("</OS>")
+            myReport.Append("<ResourcePool>").Append(Security.SecurityElement.Escape(tmpString)).AppendLine("</ResourcePool>")
             myReport.Append("<PrimaryIP>").Append(tmpGuest.ipAddress).AppendLine("</PrimaryIP>")
             myReport.Append("<VMToolVersion>").Append(tmpGuest.toolsVersion).AppendLine("</VMToolVersion>")
 
             ' Loop through NICs
             For Each aEthernetCard In aVMNode.Nodes
                 ' Add NIC information (based on free flowing text)
-                myReport.Append("<VirtualNIC><Network>").Append(aEthernetCard.Text).AppendLine("</Network>")
+                myReport.Append("<VirtualNIC><Network>").Append(Security.SecurityElement.Escape(aEthernetCard.Text)).AppendLine("</Network>")
                 myReport.Append("<MACType>").Append(CType(aEthernetCard.Tag, VirtualEthernetCard).addressType).AppendLine("</MACType>")
                 tmpMAC = CType(aEthernetCard.Tag, VirtualEthernetCard).macAddress
                 tmpIP = ""
@@ -316,7 +316,7 @@ Public Class frmMain
 
             If Not tmpGuest.disk Is Nothing Then
                 For Each tmpDisk In tmpGuest.disk
-                    myReport.Append("<VirtualDisk><Path>").Append(tmpDisk.diskPath).AppendLine("</Path>")
+                    myReport.Append("<VirtualDisk><Path>").Append(Security.SecurityElement.Escape(tmpDisk.diskPath)).AppendLine("</Path>")
                     myReport.Append("<Capacity>").Append(tmpDisk.capacity).AppendLine("</Capacity>")
                     myReport.Append("<FreeSpace>").Append(tmpDisk.freeSpace).AppendLine("</FreeSpace></VirtualDisk>")
                 Next
@@ -348,8 +348,11 @@ Public Class frmMain
             End If
             ' CreateText will create the new file
             writer = aFile.CreateText()
-            writer.Write(myReport.ToString)
-            writer.Close()
+            Try
+                writer.Write(myReport.ToString)
+            Finally
+                writer.Close()
+            End Try
         End If
     End Sub
 End Class

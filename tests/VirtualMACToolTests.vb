@@ -163,7 +163,7 @@ Public Class VirtualMACToolTests
         IO.File.Delete(strSaveAs)
         Assert.Equal(3, aReport.Root.Elements("VirtualMachine").Count())
         aVM = aReport.Root.Elements("VirtualMachine").First(Function(v) v.Element("Name").Value = "test01")
-        Assert.Equal("Test", aVM.Element("ResourcePool").Value)
+        Assert.Equal("Test & QA", aVM.Element("ResourcePool").Value)
         aVM = aReport.Root.Elements("VirtualMachine").First()
         Assert.Equal("10.0.5.21", aVM.Elements("VirtualNIC").First(Function(n) n.Element("MAC").Value = "00:50:56:8a:11:22").Element("IP").Value)
         Assert.Equal("C:\", aVM.Element("VirtualDisk").Element("Path").Value)
