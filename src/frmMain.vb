@@ -60,7 +60,7 @@ Public Class frmMain
             aNIC.macAddress = txtNewMAC.Text
             ' aNIC is the same object held in the tree node's Tag, so these edits change the
             ' cached card the tree shows until the task result is known.
-            aChangelist(0).device = CType(aNIC, VirtualDevice)
+            aChangelist(0).device = aNIC
             aVM.deviceChange = aChangelist
 
             ' Make VM configuration change and monitor task execution
@@ -130,7 +130,7 @@ Public Class frmMain
             ' the new value is only known after reading the hardware back.
             aNIC.macAddress = Nothing
 
-            aChangelist(0).device = CType(aNIC, VirtualDevice)
+            aChangelist(0).device = aNIC
             aVM.deviceChange = aChangelist
 
             ' Make VM configuration change and monitor task execution
